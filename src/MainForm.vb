@@ -232,7 +232,8 @@ Public Class MainForm
         resno += 1
         mylog.ResNo = resno
 
-        'メッセージの生成
+        'メッセージの生成 (添付ファイルの有無によらず、日付との間に <> を加える)
+        LogString = LogString & "<>"
         If mylog.AttachFileName.Length > 0 Then
             Dim readAttachFilePath As String = ReadFolderPath.Text & "\" & mylog.AttachFileName
             Dim writeAttachFilePath As String = WriteFolderPath.Text & "\img\" & sleadkey & "\" & mylog.AttachFileName
@@ -244,12 +245,8 @@ Public Class MainForm
                 ToolStripStatusLabel1.Text = readAttachFilePath & "をコピーしています・・・"
                 Me.Refresh()
                 My.Computer.FileSystem.CopyFile(readAttachFilePath, writeAttachFilePath, True)
-                LogString = LogString & "<>" & writeAttachFileURL & " (" & CInt(My.Computer.FileSystem.GetFileInfo(writeAttachFilePath).Length / 1000) & "KB)<br>"
+                LogString = LogString & writeAttachFileURL & " (" & CInt(My.Computer.FileSystem.GetFileInfo(writeAttachFilePath).Length / 1000) & "KB)<br>"
             End If
-
-        Else
-            '添付ファイルなしの場合、<> をレコードに加える
-            LogString = LogString & "<>"
         End If
 
         If (mylog.PID <> 0) Then

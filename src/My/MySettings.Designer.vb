@@ -79,4 +79,14 @@ Namespace My
             End Set
         End Property
     End Class
+    
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute()>  _
+    Friend Module MySettingsProperty
+        
+        Friend ReadOnly Property Settings() As Global.CyclamenTo2ch.My.MySettings
+            Get
+                Return Global.CyclamenTo2ch.My.MySettings.Default
+            End Get
+        End Property
+    End Module
 End Namespace
