@@ -50,6 +50,8 @@ Public Class MainForm
                     .PID = CInt(Mid(fields(12), InStr(fields(12), "]") + 1, 3))
                     .AttachFileName = fields(16)
 
+                    '親記事のファイルがないレスは、ルート記事として出力する
+                    If (.PID > 0) AndAlso myLogs(.PID).PostDate Is Nothing Then .PID = 0
                     If (.PID > 0) Then
                         myLogs(.PID).ChildNodes.Add(myLogs(i))
                     Else
@@ -168,6 +170,8 @@ Public Class MainForm
         Dim sLeadKey As String = ""
         Dim sTreeName As String = ""
         Dim mylog As LogNode
+        '書き込んだスレッドのキー
+        Dim usedKeys As New List(Of String)
 
         '記事の書き込みを開始
         For Each mylog In outputLogs
@@ -182,6 +186,11 @@ Public Class MainForm
                 SeparateCopy(mylog, sLeadKey & "_" & sTreeName)
             Else
                 My.Computer.FileSystem.CreateDirectory(WriteFolderPath.Text & "\dat")
+                '同じ秒に始まるスレッドは、空いている次の秒をキーにする
+                Do While usedKeys.Contains(sLeadKey)
+                    sLeadKey = (CLng(sLeadKey) + 1).ToString()
+                Loop
+                usedKeys.Add(sLeadKey)
                 WriteLog(mylog, sLeadKey, 0)
             End If
 
@@ -276,7 +285,8 @@ Public Class MainForm
         Dim writeFilePath As String = WriteFolderPath.Text & "\dat\" & sleadkey & ".dat"
         ToolStripStatusLabel1.Text = writeFilePath & " を書き込んでいます・・・"
         Me.Refresh()
-        My.Computer.FileSystem.WriteAllText(writeFilePath, LogString, True, System.Text.Encoding.GetEncoding("SHIFT-JIS"))
+        'スレッドの1行目は既存のファイルを上書きし、2行目からは追記する
+        My.Computer.FileSystem.WriteAllText(writeFilePath, LogString, resno > 1, System.Text.Encoding.GetEncoding("SHIFT-JIS"))
 
         Dim childlog As LogNode
         For Each childlog In mylog.ChildNodes

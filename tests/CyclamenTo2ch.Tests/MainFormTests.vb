@@ -3,6 +3,8 @@ Public Class MainFormTests
     Private Shared ReadOnly SJIS As Text.Encoding = Text.Encoding.GetEncoding(932)
     Private Const Key1 As String = "1168862400" '2007/01/15 12:00:00
     Private Const Key5 As String = "1168938000" '2007/01/16 09:00:00
+    Private Const Key6 As String = "1169028000" '2007/01/17 10:00:00
+    Private Const Key7 As String = "1168938001" 'Key5 と同じ秒に始まる次のスレッド
 
     Private Class StartApp
         Inherits Global.CyclamenTo2ch.My.MyApplication
@@ -46,8 +48,8 @@ Public Class MainFormTests
     End Function
 
     '実行し、最後のメッセージボックスを閉じる。出力フォルダを返す
-    Private Shared Function Convert(form As Form) As String
-        Dim outDir As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
+    Private Shared Function Convert(form As Form, Optional outDir As String = Nothing) As String
+        If outDir Is Nothing Then outDir = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
         form.Controls("WriteFolderPath").Text = outDir
         Dim closer As New Timer With {.Interval = 200}
         AddHandler closer.Tick, Sub()
@@ -123,12 +125,19 @@ Public Class MainFormTests
     <Fact>
     Public Sub ConvertWritesOneDatPerThread()
         Dim dir As String = MakeLogs()
+        '6 は欠番 3 へのレス、7 は 5 と同じ秒に始まるスレッド
+        WritePost(dir, 6, 3, "20070117_100000", "五郎", "Re: 消えた記事", "親なし")
+        WritePost(dir, 7, 0, "20070116_090000", "六郎", "同時", "同じ秒")
         Dim form As MainForm = OpenForm(dir)
         Dim outDir As String = Convert(form)
+        '同じ出力フォルダへもう一度実行しても重複しない
+        Convert(form, outDir)
         Assert.Equal("太郎<><>2007/01/15 12:00:00<>話題:1<br><br>本文x_リンク<>話題:1" & vbCrLf &
                      "花子<><>2007/01/15 13:00:00<>http://bbs.test/img/" & Key1 & "/pic.jpg (2KB)<br>&gt;&gt;1 Re: 話題<br><br>返信<>" & vbCrLf &
                      "次郎<><>2007/01/15 14:00:00<>&gt;&gt;2 Re^2<br><br>再返信<>" & vbCrLf, ReadDat(outDir, Key1))
         Assert.Equal("三郎<><>2007/01/16 09:00:00<>雑談<br><br>独り言<>雑談" & vbCrLf, ReadDat(outDir, Key5))
+        Assert.Equal("六郎<><>2007/01/16 09:00:00<>同時<br><br>同じ秒<>同時" & vbCrLf, ReadDat(outDir, Key7))
+        Assert.Equal("五郎<><>2007/01/17 10:00:00<>Re: 消えた記事<br><br>親なし<>Re: 消えた記事" & vbCrLf, ReadDat(outDir, Key6))
         Assert.Equal(2000, New FileInfo(Path.Combine(outDir, "img", Key1, "pic.jpg")).Length)
         form.Dispose()
     End Sub
