@@ -151,7 +151,7 @@ Public Class MainForm
         outputLogs = myRootLogs
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles StartConvert.Click
+    Private Sub StartConvert_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles StartConvert.Click
         'すべての記事をリストアップ
         GetNodesList()
 
