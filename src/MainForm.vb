@@ -38,7 +38,6 @@ Public Class MainForm
             If My.Computer.FileSystem.FileExists(readFilePath) Then
                 'ファイルを読み込み
                 fields = GetLogFields(readFilePath)
-                Dim mylog As New LogNode
                 With myLogs(i)
                     'データの生成
                     .PostDate = Mid(fields(0), 1, 4) & "/" & Mid(fields(0), 5, 2) & "/" & Mid(fields(0), 7, 2) & " " & Mid(fields(0), 10, 2) & ":" & Mid(fields(0), 12, 2) & ":" & Mid(fields(0), 14, 2)
@@ -180,7 +179,6 @@ Public Class MainForm
             '出力フォルダの確認／作成／読込
             My.Computer.FileSystem.CreateDirectory(WriteFolderPath.Text)
 
-            Dim i As Integer = 0
             If SeparateByTree.Checked Then
                 sTreeName = System.Text.RegularExpressions.Regex.Replace(mylog.Subject, "[\\\/:,;*?""<>|]", "_")
                 SeparateCopy(mylog, sLeadKey & "_" & sTreeName)
@@ -308,7 +306,6 @@ Public Class MainForm
         Dim LogFields(17) As String
         Dim DelFields As Byte() = {38, 35, 57, 53, 59}
         Dim LogBytes As Byte()
-        Dim log As String = ""
         Dim LogList As List(Of Byte)
         Dim LogString As String
 
@@ -317,9 +314,6 @@ Public Class MainForm
 
         'バイトの置換
         For i As Integer = 0 To LogBytes.Length - 5
-
-            log &= Convert.ToString(LogBytes(i), 16) & " "
-
             If (LogBytes(i) = DelFields(0)) Then
                 For j As Integer = 1 To 4
                     If (LogBytes(i + j) <> DelFields(j)) Then
@@ -455,6 +449,6 @@ Public Class MainForm
     End Sub
 
     Private Sub SiteURL_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles SiteURL.LinkClicked
-        System.Diagnostics.Process.Start(SiteURL.Text.ToString)
+        System.Diagnostics.Process.Start(SiteURL.Text)
     End Sub
 End Class
